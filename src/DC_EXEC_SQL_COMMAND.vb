@@ -52,6 +52,7 @@ Public Class DC_EXEC_SQL_COMMAND
 
             If ((pCS = "") Or (pSQLfile = "")) Then
                 Panel_Wait.Visible = False
+                Me.WindowState = FormWindowState.Normal
                 Me.Width = 550
                 Me.Height = 220
                 Label1.Visible = True
@@ -59,7 +60,6 @@ Public Class DC_EXEC_SQL_COMMAND
                 PictureBox_SS.Left = 444
                 LinkLabel_SS.Top = 174
                 LinkLabel_SS.Left = 345
-                Me.WindowState = FormWindowState.Normal
                 Return
             End If
 
@@ -150,6 +150,7 @@ Public Class DC_EXEC_SQL_COMMAND
                 Button1.Visible = True
                 Me.WindowState = FormWindowState.Normal
             Else
+                NotifyIcon.Dispose()
                 Me.Close()
             End If
         Catch ex As Exception
@@ -204,6 +205,7 @@ Public Class DC_EXEC_SQL_COMMAND
     End Sub
 
     Private Sub LinkLabel_SS_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel_SS.LinkClicked
+        LinkLabel1_LinkClicked(sender, e)
 
     End Sub
 
