@@ -83,18 +83,18 @@ Public Class DC_EXEC_SQL_COMMAND
     End Sub
 
     Private Sub BackgroundWorker_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker.DoWork
+        'API Connection string
+        Dim myConnection As New SqlConnection
+        ' 2. define command:
+        Dim myCommand As New SqlDataAdapter
         Try
             pOK = False
-            'API Connection string
-            Dim myConnection As New SqlConnection
             myConnection.ConnectionString = pCS
 
-            ' 2. define command:
-            Dim myCommand As New SqlDataAdapter
             myCommand.SelectCommand = New SqlCommand
             myConnection.Open()
 
-            pSQLfile = Replace(pSQLfile, ".\", My.Application.Info.DirectoryPath & "\")
+            If pSQLfile.StartsWith(".\") Then pSQLfile = Replace(pSQLfile, ".\", My.Application.Info.DirectoryPath & "\", 1, 1)
             Dim pSQL As String = My.Computer.FileSystem.ReadAllText(pSQLfile, System.Text.Encoding.Default)
             If pParams.Count > 0 Then pSQL = Add_Params_To_SQLguery(pSQL)
 
@@ -119,6 +119,8 @@ Public Class DC_EXEC_SQL_COMMAND
             pOK = False
             BackgroundWorker.CancelAsync()
             s_ERROR(ex.Message, ex.StackTrace)
+            myCommand?.Dispose()
+            myConnection?.Dispose()
         End Try
     End Sub
 
@@ -128,7 +130,7 @@ Public Class DC_EXEC_SQL_COMMAND
             Dim pX As String = ""
             For i As Integer = 0 To pParams.Count - 1
                 pX = "@p" & (i + 1).ToString
-                pNewSQL = Replace(pNewSQL.ToUpper, pX.ToUpper, pParams(i).ToUpper)
+                pNewSQL = Replace(pNewSQL, pX, pParams(i), Compare:=CompareMethod.Text)
             Next
             Return pNewSQL
         Catch ex As Exception
@@ -169,9 +171,9 @@ Public Class DC_EXEC_SQL_COMMAND
             My.Computer.FileSystem.WriteAllText(My.Application.Info.DirectoryPath & "\ERRORS.LOG", pERROR, True)
 
             pOK = False
-            S_RESULT()
+            My.Computer.FileSystem.WriteAllText(My.Application.Info.DirectoryPath & "\Result.txt", pOK.ToString, False)
         Catch ex As Exception
-            s_ERROR(ex.Message, ex.StackTrace)
+            'The log or the result can't be written: reporting that through s_ERROR again would never end
         End Try
     End Sub
 

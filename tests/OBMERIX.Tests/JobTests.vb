@@ -68,14 +68,14 @@ Public Class JobTests
     <Fact>
     Public Sub RunsTheFileWithItsParameters()
         Dim sql As String = Path.Combine(pProgram, "people.sql")
-        System.IO.File.WriteAllText(sql, "CREATE TABLE people(name TEXT, city TEXT); INSERT INTO people VALUES('@p1', '@p2');")
-        Using program As Process = Start(pServer.ConnectionString("people"), sql, "0", "anna", "athens")
+        System.IO.File.WriteAllText(sql, "CREATE TABLE people(name TEXT, city TEXT); INSERT INTO people VALUES('@p1', '@P2');")
+        Using program As Process = Start(pServer.ConnectionString("people"), sql, "0", "Anna", "Athens")
             Assert.True(program.WaitForExit(60000))
             Assert.Equal(0, program.ExitCode)
         End Using
         Assert.Equal("True", Text("Result.txt"))
-        Assert.Equal("ANNA,ATHENS", pServer.Query("people", "SELECT name || ',' || city FROM people"))
-        Assert.Equal("CREATE TABLE PEOPLE(NAME TEXT, CITY TEXT); INSERT INTO PEOPLE VALUES('ANNA', 'ATHENS');", Text("tmp_EXEC_SQL.sql"))
+        Assert.Equal("Anna,Athens", pServer.Query("people", "SELECT name || ',' || city FROM people"))
+        Assert.Equal("CREATE TABLE people(name TEXT, city TEXT); INSERT INTO people VALUES('Anna', 'Athens');", Text("tmp_EXEC_SQL.sql"))
         Assert.EndsWith("THE COMMAND EXECUTED SUCCESSFULLY", Text("ERRORS.LOG"))
     End Sub
 
@@ -104,6 +104,20 @@ Public Class JobTests
         End Using
         Assert.Equal("False", Text("Result.txt"))
         Assert.Contains("GENERAL: SQLite Error 1: 'no such table: nowhere'.", Text("ERRORS.LOG"))
+    End Sub
+
+    <Theory>
+    <InlineData("ERRORS.LOG", "Result.txt", "False")>
+    <InlineData("Result.txt", "ERRORS.LOG", "no such table: nowhere")>
+    Public Sub StaysOpenWhenTheLogOrTheResultCantBeWritten(blocked As String, written As String, says As String)
+        Directory.CreateDirectory(Path.Combine(pProgram, blocked))
+        System.IO.File.WriteAllText(Path.Combine(pProgram, "bad.sql"), "INSERT INTO nowhere VALUES(1);")
+        Using program As Process = Start(pServer.ConnectionString("blocked"), ".\bad.sql", "1")
+            Threading.Thread.Sleep(8000)
+            Assert.False(program.HasExited)
+            program.Kill()
+        End Using
+        Assert.Contains(says, Text(written))
     End Sub
 
     <Fact>
