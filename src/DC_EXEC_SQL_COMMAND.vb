@@ -96,7 +96,7 @@ Public Class DC_EXEC_SQL_COMMAND
 
             If pSQLfile.StartsWith(".\") Then pSQLfile = Replace(pSQLfile, ".\", My.Application.Info.DirectoryPath & "\", 1, 1)
             Dim pSQL As String = My.Computer.FileSystem.ReadAllText(pSQLfile, System.Text.Encoding.Default)
-            If pParams.Count > 0 Then pSQL = Add_Params_To_SQLguery(pSQL)
+            If pParams.Count > 0 Then pSQL = Add_Params_To_SQLquery(pSQL)
 
             myCommand.SelectCommand.Connection = myConnection
             myCommand.SelectCommand.CommandType = CommandType.Text
@@ -124,7 +124,7 @@ Public Class DC_EXEC_SQL_COMMAND
         End Try
     End Sub
 
-    Private Function Add_Params_To_SQLguery(pSQL As String) As String
+    Private Function Add_Params_To_SQLquery(pSQL As String) As String
         Try
             Dim pNewSQL As String = pSQL
             Dim pX As String = ""
