@@ -127,10 +127,8 @@ Public Class DC_EXEC_SQL_COMMAND
     Private Function Add_Params_To_SQLquery(pSQL As String) As String
         Try
             Dim pNewSQL As String = pSQL
-            Dim pX As String = ""
             For i As Integer = 0 To pParams.Count - 1
-                pX = "@p" & (i + 1).ToString
-                pNewSQL = Replace(pNewSQL, pX, pParams(i), Compare:=CompareMethod.Text)
+                pNewSQL = Replace(pNewSQL, "@p" & (i + 1).ToString, pParams(i), Compare:=CompareMethod.Text)
             Next
             Return pNewSQL
         Catch ex As Exception
